@@ -3,7 +3,7 @@ Imports System.IO
 
 Public Class MainForm
 
-    Private connectionString As String = "Data Source=db-server.example;Initial Catalog=M1_PRODUCTION;User ID=sa;Password=<password>"
+    Private connectionString As String = My.Settings.ConnectionString
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Display the application version in the title bar
