@@ -177,7 +177,8 @@ Public Module SqlServerStandIn
         Dim types(reader.FieldCount - 1) As Byte
         writer.Write(CByte(&H81)) : writer.Write(CShort(reader.FieldCount))
         For i = 0 To reader.FieldCount - 1
-            Dim sample = rows.Select(Function(row) row(i)).FirstOrDefault(Function(value) Not IsDBNull(value))
+            Dim column = i
+            Dim sample = rows.Select(Function(row) row(column)).FirstOrDefault(Function(value) Not IsDBNull(value))
             types(i) = If(TypeOf sample Is String, If(Regex.IsMatch(sample, "^\d{4}-\d\d-\d\d$"), &H28, &HE7), &H26)
             writer.Write(0) : writer.Write(CShort(1)) : writer.Write(types(i)) ' user type, nullable, type
             If types(i) = &H26 Then writer.Write(CByte(4))

@@ -12,15 +12,20 @@ Public Class MainFormTests
     Private ReadOnly server As TcpListener = SqlServerStandIn.Start(0, "../../../../stubs/M1_PRODUCTION.sql", "../../../TestData.sql")
     Private ReadOnly form As MainForm
     Private ReadOnly startMessages As List(Of String)
+    ' The main form and every dialog seen, disposed at the end: Mono fails when it finalizes them.
+    Private ReadOnly forms As New List(Of Form)
 
     Public Sub New()
         Global.InspectionMetrics.My.MySettings.Default("ConnectionString") = "Data Source=127.0.0.1," & CType(server.LocalEndpoint, IPEndPoint).Port & ";User ID=sa;Password=test;Pooling=false;Connect Timeout=2"
         form = New MainForm()
+        forms.Add(form)
         startMessages = Run(AddressOf form.Show)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        form.Dispose()
+        For i = forms.Count - 1 To 0 Step -1
+            forms(i).Dispose()
+        Next
         server.Stop()
     End Sub
 
@@ -34,8 +39,8 @@ Public Class MainFormTests
     <Fact>
     Public Sub ChosenDayShowsPercentByRuleAndRefreshShowsNewEntries()
         Control(Of DateTimePicker)(form, "DateTimePicker1").Value = Day
-        ' E1 frequency 1, E2 completed 0, E3 25 \ 10 = 2 expected, E4 2 of 1 capped, E5 no instruction
-        Assert.Equal({"100.00%", "100.00%", "50.00%", "100.00%", "0.00%"}, Percents())
+        ' E1 frequency 1, E2 completed 0, E3 35 \ 10 = 3 expected, E4 2 of 1 capped, E5 no instruction
+        Assert.Equal({"100.00%", "100.00%", "33.33%", "100.00%", "0.00%"}, Percents())
         ' E3 records a second inspection of the same job operation.
         Using connection As New SqlConnection(Global.InspectionMetrics.My.MySettings.Default.ConnectionString),
               command As New SqlCommand("INSERT INTO uInspectionResults SELECT @Created, uaaEmployeeID, uaaJobID, uaaJobOperationID, uaaPartID FROM uInspectionResults WHERE uaaEmployeeID = @Employee", connection)
@@ -45,7 +50,7 @@ Public Class MainFormTests
             command.ExecuteNonQuery()
         End Using
         Assert.Empty(Run(Sub() Control(Of Button)(form, "btnRefresh").PerformClick()))
-        Assert.Equal({"100.00%", "100.00%", "100.00%", "100.00%", "0.00%"}, Percents())
+        Assert.Equal({"100.00%", "100.00%", "66.67%", "100.00%", "0.00%"}, Percents())
     End Sub
 
     <Fact>
@@ -58,7 +63,7 @@ Public Class MainFormTests
         Dim lines = IO.File.ReadAllLines(file)
         Assert.Equal("EntryDate,uaaEmployeeID,uaaJobID,uaaJobOperationID,PartID,Frequency,CompletedQty,TotalEntries,PercentCompleted,", lines(0))
         Assert.Equal(6, lines.Length)
-        Assert.Contains(lines, Function(line) line.EndsWith(",E3,J2,20,P2,10,25,1,50.00%,"))
+        Assert.Contains(lines, Function(line) line.EndsWith(",E3,J2,20,P2,10,35,1,33.33%,"))
         picker.Value = New DateTime(2024, 3, 6)
         Assert.Equal({"No data to export!"}, Run(export))
     End Sub
@@ -110,12 +115,11 @@ Public Class MainFormTests
     Private Function Run(action As Action, ParamArray answers As Action(Of Form)()) As List(Of String)
         Dim messages As New List(Of String)
         Dim pending As New Queue(Of Action(Of Form))(answers)
-        Dim seen As New List(Of Form) From {form}
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick,
                 Sub()
-                    For Each dialog In Application.OpenForms.Cast(Of Form)().Except(seen).ToList()
-                        seen.Add(dialog)
+                    For Each dialog In Application.OpenForms.Cast(Of Form)().Except(forms).ToList()
+                        forms.Add(dialog)
                         Dim text = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                         If text Is Nothing Then
                             ' Answered after this tick, so that the timer ticks on in the dialogs that the answer opens.

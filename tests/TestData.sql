@@ -1,6 +1,6 @@
 -- The tests' data for the SQL Server stand-in: one row today, and on 2024-03-04 a row for each case of LoadData's rule.
 INSERT INTO uInspectionInstructions VALUES ('P1', 10, 1), ('P2', 20, 10);
-INSERT INTO JobOperations VALUES ('J1', 10, 40), ('J2', 20, 25), ('J3', 20, 0), ('J4', 20, 10), ('J5', 30, 8);
+INSERT INTO JobOperations VALUES ('J1', 10, 40), ('J2', 20, 35), ('J3', 20, 0), ('J4', 20, 10), ('J5', 30, 8);
 INSERT INTO uInspectionResults VALUES
     (datetime('now', 'localtime'), 'E1', 'J1', 10, 'P1'),
     ('2024-03-04 08:00:00', 'E1', 'J1', 10, 'P1'),
