@@ -60,7 +60,8 @@ Public Module SqlServerStandIn
                     Do
                         header = reader.ReadBytes(8)
                         If header.Length < 8 Then Return
-                        message.Write(reader.ReadBytes(header(2) * 256 + header(3) - 8), 0, header(2) * 256 + header(3) - 8)
+                        Dim body = reader.ReadBytes(header(2) * 256 + header(3) - 8)
+                        message.Write(body, 0, body.Length)
                     Loop Until (header(1) And 1) = 1
                     Select Case header(0)
                         Case &H12 ' PRELOGIN: version 15.0.2000, encryption not supported
