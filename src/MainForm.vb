@@ -169,6 +169,7 @@ GROUP BY
         ' while the dialog is still open.
         AddHandler exportDateForm.ExportData, AddressOf ExportDataToCSVRange
         exportDateForm.ShowDialog() ' Use Show if you don't want it to be modal
+        exportDateForm.Dispose()
     End Sub
 
     Private Sub ExportDataToCSVRange(startDate As DateTime, endDate As DateTime)
