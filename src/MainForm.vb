@@ -5,7 +5,7 @@ Public Class MainForm
 
     Private connectionString As String = My.Settings.ConnectionString
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Display the application version in the title bar
         Dim version As String = My.Settings.Version
         Me.Text = "Inspection Metrics - v" & version
