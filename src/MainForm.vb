@@ -157,7 +157,7 @@ GROUP BY
         LoadData(DateTimePicker1.Value.Date)
     End Sub
 
-    Private Sub TextContains_TextChanged(sender As Object, e As EventArgs) Handles DateTimePicker1.ValueChanged
+    Private Sub DateTimePicker1_ValueChanged(sender As Object, e As EventArgs) Handles DateTimePicker1.ValueChanged
         ' Every date change reloads the grid; Refresh reruns the same date.
         LoadData(DateTimePicker1.Value.Date)
     End Sub
