@@ -53,8 +53,8 @@ GROUP BY
                     command.Parameters.AddWithValue("@SelectedDate", selectedDate)
 
                     Dim dt As New DataTable()
-                    Dim adapter As SqlDataReader = command.ExecuteReader()
-                    dt.Load(adapter)
+                    Dim reader As SqlDataReader = command.ExecuteReader()
+                    dt.Load(reader)
 
                     ' Ensure the "PercentCompleted" column exists as a string column
                     If Not dt.Columns.Contains("PercentCompleted") Then
